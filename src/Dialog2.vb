@@ -1,0 +1,20 @@
+''' <summary>
+''' Action of step Label2 (index × 10). The list's choice goes into Label3. OK sets Form1.Tag to
+''' "action" and hides the dialog, which so keeps Label2 and Label3 for Form1's next majgraph.
+''' </summary>
+Public Class Dialog2
+
+    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
+        Label3.Text = ListBox1.Text
+    End Sub
+
+    Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
+        Form1.Tag = "action"
+        Me.Hide()
+    End Sub
+
+    Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
+        Me.Hide()
+    End Sub
+
+End Class
