@@ -621,7 +621,7 @@ fin:
                         Timer2.Tag = J
                         Timer2.Start()
                     Else
-                        If valtimer3 = False Then
+                        If listeliaison(J).texte = "Attente_0,5s" And valtimer3 = False Then
                             valtimer3 = True
                             Timer3.Tag = J
                             Timer3.Start()

@@ -1331,10 +1331,10 @@ Namespace viewerdirect3d
         End Function 'IsTimeUp
 
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
-            ' Disposing the form ends the loop in Main, which runs only while frame.Created is
-            ' true.
+            ' Closing the form raises FormClosed, which resets the run, and disposes it, which
+            ' ends the loop in Main, which runs only while frame.Created is true.
             If Asc(e.KeyChar) = Keys.Escape Then
-                Dispose()
+                Close()
             End If
 
             If Asc(e.KeyChar) = Asc("z"c) Then
@@ -1391,7 +1391,8 @@ Namespace viewerdirect3d
         End Sub 'OnResize
 
         Public Shared Sub Main()
-            Dim frame As New visionneuse()
+            ' The default instance, so that Form1's visionneuse.Close() reaches this viewer.
+            Dim frame As visionneuse = My.Forms.visionneuse
 
             ' initialise Direct3D
             If Not frame.InitializeGraphics() Then
