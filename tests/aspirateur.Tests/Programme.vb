@@ -141,8 +141,8 @@ Module Programme
                 GetType(FileDialog).GetMethod("OnClickCancelButton", Cache).Invoke(Champ(f, "owner"), New Object() {Nothing, EventArgs.Empty})
             Else
                 Dim dialogue As Object = Champ(f, "owner")
-                CType(Champ(dialogue, "fileNameComboBox"), ComboBox).Text = fichier
-                CType(Champ(dialogue, "openSaveButton"), Button).PerformClick()
+                CType(GetType(FileDialog).GetField("fileNameComboBox", Cache).GetValue(dialogue), ComboBox).Text = fichier
+                CType(GetType(FileDialog).GetField("openSaveButton", Cache).GetValue(dialogue), Button).PerformClick()
             End If
         Next
     End Sub

@@ -1,0 +1,82 @@
+Imports System.IO
+
+''' <summary>
+''' Saving (Button5) and opening (Button4) a chart as an INI-style .isi file.
+''' </summary>
+Public Class Fichiers
+
+    Private Shared Function Dossier() As String
+        Dim chemin As String = Path.Combine(Path.GetTempPath(), "aspirateur-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(chemin)
+        Return chemin
+    End Function
+
+    ''' <summary>Every step and link of the chart, as text.</summary>
+    Private Shared Function Grafcet() As String()
+        Dim lignes As New List(Of String)
+        For i = 0 To CInt(Champ(Fenetre, "nbreetape"))
+            lignes.Add(String.Join(" ", Etapes(i).x, Etapes(i).y, Etapes(i).texte))
+        Next
+        For i = 1 To CInt(Champ(Fenetre, "nbreliaison"))
+            lignes.Add(String.Join(" ", Liaisons(i).bloc1, Liaisons(i).bloc2, Liaisons(i).texte))
+        Next
+        Return lignes.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Enregistrer_puis_ouvrir_rend_le_meme_grafcet()
+        Lancer(Sub()
+                   Boucle("Avance_ligne", "Mur_devant", "Rotation+90°", "Rotation_finie")
+                   Fenetre.Button1.PerformClick()
+                   Clic(400, 240)
+                   Fenetre.Button2.PerformClick()
+                   Clic(250, 240)
+                   Clic(400, 240)
+                   Fenetre.Button3.PerformClick()
+                   Clic(400, 240)
+                   Dim avant = Grafcet()
+                   Assert.Equal("-200 0 enleve", avant(3))
+                   Dim fichier = Path.Combine(Dossier(), "essai.isi")
+                   Repondre(Sub() Fenetre.Button5.PerformClick(), fichier)
+                   Assert.Contains("nbreetape=3", File.ReadAllLines(fichier))
+
+                   Fenetre.Button7.PerformClick()
+                   Assert.NotEqual(avant, Grafcet())
+                   Repondre(Sub() Fenetre.Button4.PerformClick(), fichier)
+                   Assert.Equal(avant, Grafcet())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Enregistrer_annule_ecrit_sans_titre()
+        Dim ici = Environment.CurrentDirectory
+        Try
+            Environment.CurrentDirectory = Dossier()
+            Lancer(Sub()
+                       DoubleClic(250, 150)
+                       Choisir(Action, "Spirale-")
+                       Repondre(Sub() Fenetre.Button5.PerformClick())
+                   End Sub)
+            Assert.Equal({"[tailles]", "nbreetape=1", "nbreliaison=1", "[etapes]", "texte0=", "x0=250", "y0=60",
+                          "texte1=Spirale-", "x1=250", "y1=150", "[transitions]", "texte1=Marche", "bloc11=0", "bloc21=1"},
+                         File.ReadAllLines("sans titre.isi"))
+        Finally
+            Environment.CurrentDirectory = ici
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Ouvrir_sans_nombre_d_etapes_ne_change_rien()
+        Lancer(Sub()
+                   Fenetre.Button1.PerformClick()
+                   Clic(400, 240)
+                   Dim avant = Grafcet()
+                   Dim fichier = Path.Combine(Dossier(), "vide.isi")
+                   File.WriteAllText(fichier, "[tailles]" & vbCrLf & "nbreliaison=1" & vbCrLf & "[etapes]" & vbCrLf & "x0=10" & vbCrLf)
+                   Repondre(Sub() Fenetre.Button4.PerformClick(), fichier)
+                   Assert.Equal(avant, Grafcet())
+                   Repondre(Sub() Fenetre.Button4.PerformClick())
+                   Assert.Equal(avant, Grafcet())
+               End Sub)
+    End Sub
+End Class
