@@ -54,7 +54,7 @@ Public Class Fichiers
             Environment.CurrentDirectory = Dossier()
             Lancer(Sub()
                        DoubleClic(250, 150)
-                       Choisir(Action, "Spirale-")
+                       Choisir(DialogueAction, "Spirale-")
                        Repondre(Sub() Fenetre.Button5.PerformClick())
                    End Sub)
             Assert.Equal({"[tailles]", "nbreetape=1", "nbreliaison=1", "[etapes]", "texte0=", "x0=250", "y0=60",

@@ -22,19 +22,19 @@ Module Programme
         End Get
     End Property
 
-    Public ReadOnly Property Simulation As Dialog1
+    Public ReadOnly Property Panneau As Dialog1
         Get
             Return Global.aspirateur.My.MyProject.Forms.Dialog1
         End Get
     End Property
 
-    Public ReadOnly Property Action As Dialog2
+    Public ReadOnly Property DialogueAction As Dialog2
         Get
             Return Global.aspirateur.My.MyProject.Forms.Dialog2
         End Get
     End Property
 
-    Public ReadOnly Property Condition As Dialog3
+    Public ReadOnly Property DialogueCondition As Dialog3
         Get
             Return Global.aspirateur.My.MyProject.Forms.Dialog3
         End Get
@@ -46,6 +46,10 @@ Module Programme
         End Get
     End Property
 
+    ''' <summary>
+    ''' Opens Form1 on a new thread, with the pointer off the screen so that only the test's mouse
+    ''' events reach it, runs corps there, then closes every window.
+    ''' </summary>
     Sub Lancer(ByVal corps As Action)
         Dim erreur As Exception = Nothing
         Dim fil As New Thread(Sub()
@@ -154,7 +158,7 @@ Module Programme
     ''' </summary>
     Sub Simuler(ByVal scenario As IEnumerable(Of Func(Of Boolean)), Optional ByVal piece As String = "Pièce rectangulaire")
         Fenetre.Button6.PerformClick()
-        Simulation.ComboBox1.SelectedItem = piece
+        Panneau.ComboBox1.SelectedItem = piece
         Dim pas As IEnumerator(Of Func(Of Boolean)) = scenario.GetEnumerator()
         Dim attente As Func(Of Boolean) = Function() True
         Dim limite As Date = Now.AddSeconds(20)
@@ -176,10 +180,10 @@ Module Programme
                                           erreur = ex
                                           fini = True
                                       End Try
-                                      If fini And Simulation.Tag = "visio" Then Vue.Close()
+                                      If fini And Panneau.Tag = "visio" Then Vue.Close()
                                   End Sub
         minuteur.Start()
-        Simulation.Button1.PerformClick()
+        Panneau.Button1.PerformClick()
         minuteur.Dispose()
         If erreur IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(erreur).Throw()
     End Sub
@@ -198,12 +202,12 @@ Module Programme
         Clic(250, 240)
         Clic(250, 150)
         DoubleClic(250, 150)
-        Choisir(Action, action10)
+        Choisir(DialogueAction, action10)
         DoubleClic(250, 240)
-        Choisir(Action, action20)
+        Choisir(DialogueAction, action20)
         DoubleClic(Liaisons(2).x, Liaisons(2).y)
-        Choisir(Condition, vers20)
+        Choisir(DialogueCondition, vers20)
         DoubleClic(Liaisons(3).x, Liaisons(3).y)
-        Choisir(Condition, vers10)
+        Choisir(DialogueCondition, vers10)
     End Sub
 End Module

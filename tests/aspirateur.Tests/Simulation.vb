@@ -20,9 +20,9 @@ Public Class Simulation
                                Assert.Equal(1, Fenetre.derniereetape)
                                Assert.Equal("Avance_ligne", Fenetre.Label4.Text)
                                Assert.Equal("Marche", Fenetre.Label6.Text)
-                               Assert.False(Programme.Simulation.ComboBox1.Visible)
-                               Assert.False(Programme.Simulation.ControlBox)
-                               Assert.Equal("visio", Programme.Simulation.Tag)
+                               Assert.False(Panneau.ComboBox1.Visible)
+                               Assert.False(Panneau.ControlBox)
+                               Assert.Equal("visio", Panneau.Tag)
                                Yield Function() sorties.Contains("Rotation+90°")
                                Assert.Equal(0.94F, Position("aspix"))
                                Yield Function() Fenetre.derniereetape = 1 And Fenetre.Label4.Text = "Avance_ligne"
@@ -43,7 +43,7 @@ Public Class Simulation
     Public Sub Chaque_piece_arrete_ou_fait_tomber_l_aspirateur(ByVal piece As String, ByVal capteur As String, ByVal x As Single, ByVal y As Single)
         Lancer(Sub()
                    DoubleClic(250, 150)
-                   Choisir(Action, "Avance_ligne")
+                   Choisir(DialogueAction, "Avance_ligne")
                    Simuler(Iterator Function() As IEnumerable(Of Func(Of Boolean))
                                Yield Function() Math.Abs(Position("aspix") - x) < 0.001 And Position("aspiy") = y
                                Yield Function() True
@@ -95,18 +95,18 @@ Public Class Simulation
                    Boucle("", "M2", "", "/M2")
                    Simuler(Iterator Function() As IEnumerable(Of Func(Of Boolean))
                                Yield Function() Fenetre.derniereetape = 1
-                               Programme.Simulation.Button4.PerformClick()
+                               Panneau.Button4.PerformClick()
                                Assert.Equal("M3", Fenetre.Label7.Text)
                                Assert.Equal(1, Fenetre.derniereetape)
-                               Programme.Simulation.Button3.PerformClick()
+                               Panneau.Button3.PerformClick()
                                Assert.Equal("M2", Fenetre.Label7.Text)
                                Assert.Equal(2, Fenetre.derniereetape)
-                               Assert.Equal(Color.Gray, Programme.Simulation.Button4.BackColor)
-                               Assert.NotEqual(Color.Gray, Programme.Simulation.Button3.BackColor)
-                               Programme.Simulation.Button3.PerformClick()
+                               Assert.Equal(Color.Gray, Panneau.Button4.BackColor)
+                               Assert.NotEqual(Color.Gray, Panneau.Button3.BackColor)
+                               Panneau.Button3.PerformClick()
                                Assert.Equal("=0", Fenetre.Label7.Text)
                                Assert.Equal(1, Fenetre.derniereetape)
-                               Assert.Equal(Color.Gray, Programme.Simulation.Button3.BackColor)
+                               Assert.Equal(Color.Gray, Panneau.Button3.BackColor)
                            End Function())
                End Sub)
     End Sub
@@ -142,9 +142,9 @@ Public Class Simulation
     Public Sub Fermer_la_visionneuse_remet_tout_a_zero()
         Lancer(Sub()
                    DoubleClic(250, 150)
-                   Choisir(Action, "Avance_ligne")
+                   Choisir(DialogueAction, "Avance_ligne")
                    Simuler(Iterator Function() As IEnumerable(Of Func(Of Boolean))
-                               Programme.Simulation.Button2.PerformClick()
+                               Panneau.Button2.PerformClick()
                                Assert.Equal("M1", Fenetre.Label7.Text)
                                Assert.Equal(1, Fenetre.derniereetape)
                                Yield Function() Fenetre.Label5.Text = "Mur_devant"
@@ -155,14 +155,14 @@ Public Class Simulation
                    Assert.Equal("=0", Fenetre.Label7.Text)
                    Assert.Equal(0, Fenetre.derniereetape)
                    Assert.False(Fenetre.Timer1.Enabled)
-                   Assert.False(Programme.Simulation.Visible)
-                   Assert.Equal("", Programme.Simulation.Tag)
-                   Assert.True(Programme.Simulation.ControlBox)
-                   For Each b In {Programme.Simulation.Button1, Programme.Simulation.Button2}
+                   Assert.False(Panneau.Visible)
+                   Assert.Equal("", Panneau.Tag)
+                   Assert.True(Panneau.ControlBox)
+                   For Each b In {Panneau.Button1, Panneau.Button2}
                        Assert.Equal(Color.Gray, b.BackColor)
                    Next
                    Fenetre.Button6.PerformClick()
-                   Assert.True(Programme.Simulation.ComboBox1.Visible)
+                   Assert.True(Panneau.ComboBox1.Visible)
                End Sub)
     End Sub
 
