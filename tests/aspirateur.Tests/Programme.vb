@@ -180,7 +180,11 @@ Module Programme
                                           erreur = ex
                                           fini = True
                                       End Try
-                                      If fini And Panneau.Tag = "visio" Then Vue.Close()
+                                      If fini Then
+                                          For Each v In Application.OpenForms.OfType(Of visionneuse).ToArray()
+                                              v.Close()
+                                          Next
+                                      End If
                                   End Sub
         minuteur.Start()
         Panneau.Button1.PerformClick()

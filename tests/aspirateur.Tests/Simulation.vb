@@ -133,7 +133,8 @@ Public Class Simulation
                                Assert.Equal(-2.0F / 1.05F - 0.1F, Position("zoommanu"), 4)
                                Touche(ChrW(Keys.Escape))
                                Assert.True(frame.IsDisposed)
-                               Assert.Equal("=0", Fenetre.Label5.Text)
+                               ' closed, not only disposed: FormClosed has ended the run
+                               Assert.Equal("", Panneau.Tag)
                            End Function())
                End Sub)
     End Sub
@@ -172,14 +173,12 @@ Public Class Simulation
                    ' as an edited file can leave it: a link out of step 10 to no step
                    GetType(Form1).GetField("nbreliaison", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Fenetre, 2.0F)
                    Liaisons(2) = New liaison With {.bloc1 = 1, .bloc2 = -1, .texte = "=1"}
-                   Dim frame As visionneuse = Nothing
                    Simuler(Iterator Function() As IEnumerable(Of Func(Of Boolean))
-                               frame = Vue
                                Yield Function() Messages.Count > 0
+                               Assert.Empty(Application.OpenForms.OfType(Of visionneuse))
                            End Function())
                    Assert.NotEmpty(Messages)
                    Assert.All(Messages, Sub(m) Assert.Equal("Erreur de programmation du Grafcet", m))
-                   Assert.True(frame.IsDisposed)
                    Assert.False(Fenetre.Timer1.Enabled)
                    Assert.Equal("/Marche", Fenetre.Label6.Text)
                    Assert.Equal(0, Fenetre.derniereetape)
