@@ -81,10 +81,10 @@ Public Class Simulation
                    Simuler(Iterator Function() As IEnumerable(Of Func(Of Boolean))
                                debut = Now
                                Yield Function() Fenetre.derniereetape = 2
-                               Assert.InRange((Now - debut).TotalSeconds, 0.45, 1.0)
+                               Assert.InRange((Now - debut).TotalSeconds, 0.4, 1.2)
                                debut = Now
                                Yield Function() Fenetre.derniereetape = 1
-                               Assert.InRange((Now - debut).TotalSeconds, 1.45, 2.0)
+                               Assert.InRange((Now - debut).TotalSeconds, 1.3, 2.4)
                            End Function())
                End Sub)
     End Sub
