@@ -453,8 +453,8 @@ suite:
             nouveau()
             nbreliaison = sansincident
             nbreetape = reel
-            ' The transition reads pass nSize 20, so entier is widened to 20 characters here.
-            entier = Space(20)
+            ' The transition reads pass nSize 30, so entier is widened to 30 characters here.
+            entier = Space(30)
             strbuff = Space(15)
             section = "etapes"
             For J = 0 To nbreetape
@@ -463,7 +463,7 @@ suite:
                 ' The returned value is followed by a null and the leftover padding. The first
                 ' space marks the padding, and Left with I - 2 drops the null. Example: "Aspirer"
                 ' in 15 spaces puts the first space at 9, so Left keeps 7 characters. Texts must
-                ' therefore contain no space and stay under 14 characters here, or under 19 for
+                ' therefore contain no space and stay under 14 characters here, or under 29 for
                 ' transitions, so that padding remains.
                 I = InStr(strbuff, Space(1))
                 listeetapetrans(J).texte = Microsoft.VisualBasic.Left(strbuff, I - 2)
@@ -481,7 +481,7 @@ suite:
             section = "transitions"
             For J = 1 To nbreliaison
                 objetscem = "texte" & CStr(J)
-                GetPrivateProfileString(section, objetscem, "", entier, 20, INIPathX)
+                GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
                 I = InStr(entier, Space(1))
                 ' An empty transition text marks the slot as deleted, with both ends set to -1
                 ' like a link removed in the editor.
@@ -491,12 +491,12 @@ suite:
                 Else
                     listeliaison(J).texte = Microsoft.VisualBasic.Left(entier, I - 2)
                     objetscem = "bloc1" & CStr(J)
-                    GetPrivateProfileString(section, objetscem, "", entier, 20, INIPathX)
+                    GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
                     listeliaison(J).bloc1 = Val(entier)
                     objetscem = "bloc2" & CStr(J)
-                    GetPrivateProfileString(section, objetscem, "", entier, 20, INIPathX)
+                    GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
                     listeliaison(J).bloc2 = Val(entier)
-                    entier = Space(20)
+                    entier = Space(30)
                 End If
             Next J
         End If
