@@ -246,12 +246,15 @@ suite:
         'Maj avec buffer
         contexte = BufferedGraphicsManager.Current
         ' A new buffer is taken on each redraw, sized to the current display rectangle, so resizes
-        ' are followed.
-        Dim BufferedGraphic As BufferedGraphics = contexte.Allocate(Me.CreateGraphics, Me.DisplayRectangle)
+        ' are followed. It and graph are released after Render.
+        Dim BufferedGraphic As BufferedGraphics = contexte.Allocate(graph, Me.DisplayRectangle)
         BufferedGraphic.Graphics.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.HighQuality
 
         'Fond
-        BufferedGraphic.Graphics.DrawImage(My.Resources.perspective, lieudraw)
+        ' The resource gives a new bitmap on each call, released once drawn.
+        Dim fond As Bitmap = My.Resources.perspective
+        BufferedGraphic.Graphics.DrawImage(fond, lieudraw)
+        fond.Dispose()
 
 
         'Affichage des étapes
@@ -411,6 +414,8 @@ suite:
 
         BufferedGraphic.Render() 'Render!
         'Render the graphic
+        BufferedGraphic.Dispose()
+        graph.Dispose()
     End Sub
 
     Private Sub Form1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp

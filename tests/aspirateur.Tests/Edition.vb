@@ -83,6 +83,14 @@ Public Class Edition
                    Assert.Equal("Attente de commande", Fenetre.Label1.Text)
                    Souris(Fenetre, "MouseMove", 100, 100)
                    Assert.Equal(New PointF(330, 400), New PointF(Etapes(1).x, Etapes(1).y))
+                   ' each redraw of a long drag releases what it drew with
+                   Souris(Fenetre, "MouseDown", 330, 400)
+                   Dim avant = Process.GetCurrentProcess().WorkingSet64
+                   For i = 1 To 300
+                       Souris(Fenetre, "MouseMove", 330, 400)
+                   Next
+                   Souris(Fenetre, "MouseUp", 330, 400)
+                   Assert.InRange(Process.GetCurrentProcess().WorkingSet64 - avant, Long.MinValue, 30 << 20)
                End Sub)
     End Sub
 
