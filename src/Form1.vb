@@ -465,13 +465,12 @@ suite:
             For J = 0 To nbreetape
                 objetscem = "texte" & CStr(J)
                 GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
-                ' The returned value is followed by a null and the leftover padding. The first
-                ' space marks the padding, and Left with I - 2 drops the null. Example: "Aspirer"
-                ' in 15 spaces puts the first space at 9, so Left keeps 7 characters. Texts must
-                ' therefore contain no space and stay under 14 characters here, or under 29 for
-                ' transitions, so that padding remains.
-                I = InStr(strbuff, Space(1))
-                listeetapetrans(J).texte = Microsoft.VisualBasic.Left(strbuff, I - 2)
+                ' The returned value is followed by a null and the leftover padding. The null
+                ' ends the value, and Left with I - 1 drops it. Example: "Aspirer" in 15 spaces
+                ' puts the null at 8, so Left keeps 7 characters. Spaces in a text stay, and a
+                ' text longer than 14 characters here, or 29 for transitions, is cut there.
+                I = InStr(strbuff, Chr(0))
+                listeetapetrans(J).texte = Microsoft.VisualBasic.Left(strbuff, I - 1)
                 objetscem = "x" & CStr(J)
                 GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
                 ' Val reads the leading number and stops at the null.
@@ -479,22 +478,21 @@ suite:
                 objetscem = "y" & CStr(J)
                 GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
                 listeetapetrans(J).y = Val(strbuff)
-                ' Refilling with spaces guarantees padding after a shorter next value, which the
-                ' split above relies on.
+                ' Refilling with spaces clears what a longer value left after the null.
                 strbuff = Space(15)
             Next J
             section = "transitions"
             For J = 1 To nbreliaison
                 objetscem = "texte" & CStr(J)
                 GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
-                I = InStr(entier, Space(1))
+                I = InStr(entier, Chr(0))
                 ' An empty transition text marks the slot as deleted, with both ends set to -1
                 ' like a link removed in the editor.
-                If Microsoft.VisualBasic.Left(entier, I - 2) = "" Then
+                If Microsoft.VisualBasic.Left(entier, I - 1) = "" Then
                     listeliaison(J).bloc1 = -1
                     listeliaison(J).bloc2 = -1
                 Else
-                    listeliaison(J).texte = Microsoft.VisualBasic.Left(entier, I - 2)
+                    listeliaison(J).texte = Microsoft.VisualBasic.Left(entier, I - 1)
                     objetscem = "bloc1" & CStr(J)
                     GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
                     listeliaison(J).bloc1 = Val(entier)
@@ -514,8 +512,8 @@ suite:
         'enregistrer
         Dim I As Integer
 
-        ' Any error during saving ends the method silently, leaving the file as far as it was
-        ' written.
+        ' Any error during saving ends the method with a message, leaving the file as far as it
+        ' was written.
         On Error GoTo fin
         SaveFileDialog1.ShowDialog()
         Dim INIPathX, fichiertest As String
@@ -557,8 +555,11 @@ suite:
             fic.write("bloc2" & CStr(I) & "=")
             fic.writeline(listeliaison(I).bloc2)
         Next I
+        fic.Close()
+        Exit Sub
 
 fin:
+        MsgBox("Erreur d'enregistrement du fichier " & fichiertest, MsgBoxStyle.Exclamation)
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click

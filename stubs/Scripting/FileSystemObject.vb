@@ -1,7 +1,8 @@
 ' Stand-in for the Windows scripting runtime's Scripting.FileSystemObject, which exists only on
-' Windows: the members that Form1.Button5_Click calls through CreateObject. Form1 never closes
-' the file, so each write goes to the disk at once. The text is UTF-8, the form in which Mono
-' hands GetPrivateProfileStringA's ANSI strings over, and lines end with CR LF, as on Windows.
+' Windows: the members that Form1.Button5_Click calls through CreateObject. The text stream
+' keeps what is written in a buffer until Close, which writes it out and frees the file. The
+' text is UTF-8, the form in which Mono hands GetPrivateProfileStringA's ANSI strings over, and
+' lines end with CR LF, as on Windows.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -12,25 +13,28 @@ Namespace Scripting
 
         Public Function CreateTextFile(ByVal chemin As String, ByVal ecraser As Boolean) As TextStream
             If File.Exists(chemin) And Not ecraser Then Throw New IOException(chemin & " existe déjà.")
-            File.WriteAllText(chemin, "")
-            Return New TextStream(chemin)
+            Return New TextStream(New StreamWriter(chemin, False))
         End Function
 
     End Class
 
     Public Class TextStream
-        Private ReadOnly chemin As String
+        Private ReadOnly flux As StreamWriter
 
-        Friend Sub New(ByVal chemin As String)
-            Me.chemin = chemin
+        Friend Sub New(ByVal flux As StreamWriter)
+            Me.flux = flux
         End Sub
 
         Public Sub Write(ByVal texte As String)
-            File.AppendAllText(chemin, texte)
+            flux.Write(texte)
         End Sub
 
         Public Sub WriteLine(ByVal texte As String)
-            File.AppendAllText(chemin, texte & vbCrLf)
+            flux.Write(texte & vbCrLf)
+        End Sub
+
+        Public Sub Close()
+            flux.Close()
         End Sub
 
     End Class

@@ -69,6 +69,33 @@ Public Class Fichiers
     End Sub
 
     <Fact>
+    Public Sub Enregistrer_dans_un_dossier_absent_previent()
+        Lancer(Sub()
+                   Dim fichier = Path.Combine(Dossier(), "absent", "essai.isi")
+                   Repondre(Sub() Fenetre.Button5.PerformClick(), fichier)
+                   Assert.False(File.Exists(fichier))
+                   Assert.Equal("Erreur d'enregistrement du fichier " & fichier, Assert.Single(Messages))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Ouvrir_des_textes_avec_espace_ou_trop_longs()
+        Lancer(Sub()
+                   Dim fichier = Path.Combine(Dossier(), "long.isi")
+                   File.WriteAllLines(fichier, {"[tailles]", "nbreetape=2", "nbreliaison=2", "[etapes]",
+                                                "texte1=Avance lente", "x1=250", "y1=150", "texte2=Avance_puis_recul", "x2=250", "y2=250",
+                                                "[transitions]", "texte1=Marche", "bloc11=0", "bloc21=1",
+                                                "texte2=Attente_de_la_fin_de_la_course", "bloc12=1", "bloc22=2"})
+                   Repondre(Sub() Fenetre.Button4.PerformClick(), fichier)
+                   Assert.Equal("Avance lente", Etapes(1).texte)
+                   ' cut at the size of the buffers: 14 characters for a step, 29 for a transition
+                   Assert.Equal("Avance_puis_re", Etapes(2).texte)
+                   Assert.Equal("Attente_de_la_fin_de_la_cours", Liaisons(2).texte)
+                   Assert.Equal({1, 2}, {Liaisons(2).bloc1, Liaisons(2).bloc2})
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Ouvrir_sans_nombre_d_etapes_ne_change_rien()
         Lancer(Sub()
                    Fenetre.Button1.PerformClick()
