@@ -125,7 +125,7 @@ Namespace viewerdirect3d
             OnCreateVertexBuffer(vertexBuffer, Nothing)
             Me.vertexBuffer2 = New VertexBuffer(GetType(CustomVertex.PositionColored), 100000, dev, 0, Direct3D.VertexFormats.Diffuse Or Direct3D.VertexFormats.Position, Pool.Default)
 
-            AddHandler vertexBuffer2.Created, AddressOf OnCreateVertexBuffer
+            AddHandler vertexBuffer2.Created, AddressOf OnCreateVertexBuffer2
             OnCreateVertexBuffer2(vertexBuffer2, Nothing)
 
             ' The camera starts 2 units above the floor and 2 back on z. This runs again whenever
@@ -153,6 +153,8 @@ Namespace viewerdirect3d
 
             couleurs1 = RGB(256, 0, 0)
 
+            ' Reset so a refill after a device reset starts again at triangle 0.
+            nbretri2 = 0
             For i = 0 To 11
                 ' 0.5711987… equals 6.2831853…/11, the step between consecutive values of iPiSurN,
                 ' so each pass covers one wedge up to the next value.
