@@ -429,77 +429,77 @@ suite:
         Dim I, J As Integer
         Dim section As String
         Dim strbuff As String
-        Dim objetscem As String
-        Dim entier As String
-        Dim reel, sansincident As Single
+        Dim cle As String
+        Dim strbuffliaison As String
+        Dim nbreetapefichier, nbreliaisonfichier As Single
         Dim INIPathX As String
         OpenFileDialog1.ShowDialog()
         INIPathX = OpenFileDialog1.FileName
         ' GetPrivateProfileStringA writes into these fixed-length strings, so each buffer must be
         ' at least as long as the nSize passed with it.
-        entier = Space(15)
+        strbuffliaison = Space(15)
         strbuff = Space(15)
         section = "tailles"
         GetPrivateProfileString(section, "nbreetape", "", strbuff, 15, INIPathX)
-        GetPrivateProfileString(section, "nbreliaison", "", entier, 15, INIPathX)
-        If entier = "" Then
-            sansincident = 0
+        GetPrivateProfileString(section, "nbreliaison", "", strbuffliaison, 15, INIPathX)
+        If strbuffliaison = "" Then
+            nbreliaisonfichier = 0
         Else
-            sansincident = Val(entier)
+            nbreliaisonfichier = Val(strbuffliaison)
         End If
         If strbuff = "" Then
-            reel = 0
+            nbreetapefichier = 0
         Else
-            reel = Val(strbuff)
+            nbreetapefichier = Val(strbuff)
         End If
         ' A file with a missing or zero nbreetape loads nothing and leaves the current chart.
         ' Otherwise nouveau resets the base chart before the counts and entries are overwritten.
-        If reel <> 0 Then
+        If nbreetapefichier <> 0 Then
             nouveau()
-            nbreliaison = sansincident
-            nbreetape = reel
-            ' The transition reads pass nSize 30, so entier is widened to 30 characters here.
-            entier = Space(30)
+            nbreliaison = nbreliaisonfichier
+            nbreetape = nbreetapefichier
+            ' The transition reads pass nSize 30, so strbuffliaison widens to 30 characters here.
+            strbuffliaison = Space(30)
             strbuff = Space(15)
             section = "etapes"
             For J = 0 To nbreetape
-                objetscem = "texte" & CStr(J)
-                GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
+                cle = "texte" & CStr(J)
+                GetPrivateProfileString(section, cle, "", strbuff, 15, INIPathX)
                 ' The returned value is followed by a null and the leftover padding. The null
                 ' ends the value, and Left with I - 1 drops it. Example: "Aspirer" in 15 spaces
                 ' puts the null at 8, so Left keeps 7 characters. Spaces in a text stay, and a
                 ' text longer than 14 characters here, or 29 for transitions, is cut there.
                 I = InStr(strbuff, Chr(0))
                 listeetapetrans(J).texte = Microsoft.VisualBasic.Left(strbuff, I - 1)
-                objetscem = "x" & CStr(J)
-                GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
+                cle = "x" & CStr(J)
+                GetPrivateProfileString(section, cle, "", strbuff, 15, INIPathX)
                 ' Val reads the leading number and stops at the null.
                 listeetapetrans(J).x = Val(strbuff)
-                objetscem = "y" & CStr(J)
-                GetPrivateProfileString(section, objetscem, "", strbuff, 15, INIPathX)
+                cle = "y" & CStr(J)
+                GetPrivateProfileString(section, cle, "", strbuff, 15, INIPathX)
                 listeetapetrans(J).y = Val(strbuff)
                 ' Refilling with spaces clears what a longer value left after the null.
                 strbuff = Space(15)
             Next J
             section = "transitions"
             For J = 1 To nbreliaison
-                objetscem = "texte" & CStr(J)
-                GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
-                I = InStr(entier, Chr(0))
+                cle = "texte" & CStr(J)
+                GetPrivateProfileString(section, cle, "", strbuffliaison, 30, INIPathX)
+                I = InStr(strbuffliaison, Chr(0))
                 ' An empty transition text marks the slot as deleted, with both ends set to -1
                 ' like a link removed in the editor.
-                If Microsoft.VisualBasic.Left(entier, I - 1) = "" Then
+                If Microsoft.VisualBasic.Left(strbuffliaison, I - 1) = "" Then
                     listeliaison(J).bloc1 = -1
                     listeliaison(J).bloc2 = -1
                 Else
-                    listeliaison(J).texte = Microsoft.VisualBasic.Left(entier, I - 1)
-                    objetscem = "bloc1" & CStr(J)
-                    GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
-                    listeliaison(J).bloc1 = Val(entier)
-                    objetscem = "bloc2" & CStr(J)
-                    GetPrivateProfileString(section, objetscem, "", entier, 30, INIPathX)
-                    listeliaison(J).bloc2 = Val(entier)
-                    entier = Space(30)
+                    listeliaison(J).texte = Microsoft.VisualBasic.Left(strbuffliaison, I - 1)
+                    cle = "bloc1" & CStr(J)
+                    GetPrivateProfileString(section, cle, "", strbuffliaison, 30, INIPathX)
+                    listeliaison(J).bloc1 = Val(strbuffliaison)
+                    cle = "bloc2" & CStr(J)
+                    GetPrivateProfileString(section, cle, "", strbuffliaison, 30, INIPathX)
+                    listeliaison(J).bloc2 = Val(strbuffliaison)
+                    strbuffliaison = Space(30)
                 End If
             Next J
         End If
