@@ -10,7 +10,7 @@ Public Class Form1
     ''' <summary>
     ''' These Single fields hold whole numbers and are used directly as counts and array indices.
     ''' </summary>
-    Dim nbreetape, nbreliaison, blocencours, plopliaison, nbrebloc1liaison, nbrebloc2liaison As Single
+    Dim nbreetape, nbreliaison, blocencours, liaisonencours, nbrebloc1liaison, nbrebloc2liaison As Single
     Public derniereetape As Integer
     Dim valtimer2, valtimer3 As Boolean
     Private BufferredGraphic As BufferedGraphics
@@ -120,16 +120,16 @@ Public Class Form1
                 If Label1.Text = "Cliquer sur un bloc étape pour la liaison" Then
                     ' The new link takes the next slot, but nbreliaison only grows once a second
                     ' step is chosen. An unfinished link is therefore neither drawn nor saved.
-                    plopliaison = nbreliaison + 1
-                    listeliaison(plopliaison).bloc1 = I
+                    liaisonencours = nbreliaison + 1
+                    listeliaison(liaisonencours).bloc1 = I
                     Label1.Text = "Cliquer sur un second bloc étape pour la liaison"
                 End If
                 If Label1.Text = "Cliquer sur un second bloc étape pour la liaison" Then
-                    If listeliaison(plopliaison).bloc1 <> I Then
-                        listeliaison(plopliaison).bloc2 = I
-                        listeliaison(plopliaison).texte = "=1"
+                    If listeliaison(liaisonencours).bloc1 <> I Then
+                        listeliaison(liaisonencours).bloc2 = I
+                        listeliaison(liaisonencours).texte = "=1"
                         Label1.Text = "Attente de commande"
-                        nbreliaison = plopliaison
+                        nbreliaison = liaisonencours
                     End If
                 End If
                 If Label1.Text = "Cliquer pour installer une étape" Then
@@ -516,20 +516,20 @@ suite:
         ' was written.
         On Error GoTo fin
         SaveFileDialog1.ShowDialog()
-        Dim INIPathX, fichiertest As String
+        Dim INIPathX, nomfichier As String
         INIPathX = SaveFileDialog1.FileName
         ' With no name chosen, the chart is written to "sans titre.isi" relative to the current
         ' directory.
         If INIPathX = "" Then
             INIPathX = "sans titre"
-            fichiertest = INIPathX & ".isi"
+            nomfichier = INIPathX & ".isi"
         Else
-            fichiertest = INIPathX
+            nomfichier = INIPathX
         End If
         Dim mon_objet, fic
         'creation de l'objet
         mon_objet = CreateObject("Scripting.FileSystemObject")
-        fic = mon_objet.CreateTextFile(fichiertest, True)
+        fic = mon_objet.CreateTextFile(nomfichier, True)
         ' Section and key names must match those read in Button4_Click. Deleted steps and links
         ' are written too, so indices stay aligned on reload.
         fic.writeline("[tailles]")
@@ -559,7 +559,7 @@ suite:
         Exit Sub
 
 fin:
-        MsgBox("Erreur d'enregistrement du fichier " & fichiertest, MsgBoxStyle.Exclamation)
+        MsgBox("Erreur d'enregistrement du fichier " & nomfichier, MsgBoxStyle.Exclamation)
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
