@@ -1447,7 +1447,7 @@ Namespace viewerdirect3d
 
         End Sub
 
-        Private Sub Textures_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
+        Private Sub visionneuse_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
             If e.Button = System.Windows.Forms.MouseButtons.Left Then
                 ' Only the left button starts a zoom drag.
                 cliczoomencours = True
@@ -1455,7 +1455,7 @@ Namespace viewerdirect3d
             End If
         End Sub
 
-        Private Sub Textures_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
+        Private Sub visionneuse_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
             If cliczoomencours Then
                 ' valzoominit is not updated while moving, so each MouseMove event applies the
                 ' full offset from the press point; 150 px below it subtracts 0.1 per event.
@@ -1463,7 +1463,7 @@ Namespace viewerdirect3d
             End If
         End Sub
 
-        Private Sub Textures_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
+        Private Sub visionneuse_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
             ' Releasing any button ends the drag, not only the left one.
             If clicencours Then clicencours = False
             If cliczoomencours Then cliczoomencours = False
