@@ -161,7 +161,7 @@ Namespace viewerdirect3d
                 Dim DeuxPiSurN As Single = 0.57119871330159055D
                 ' i runs 0 to 11, giving twelve wedges; the last starts at 6.28, where the first
                 ' one starts.
-                Dim iPiSurN As Single = CSng(6.2831853071795862D * i) / 11
+                Dim iPiSurN As Single = CSng(Math.PI * 2 * i) / 11
                 'sens direct
                 yfinal = 0.04
                 xfinal = 0.05 * CSng(Math.Sin(iPiSurN))
