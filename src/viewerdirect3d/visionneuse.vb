@@ -148,7 +148,7 @@ Namespace viewerdirect3d
         Public Sub OnCreateVertexBuffer2(ByVal sender As Object, ByVal e As EventArgs)
             Dim vb As VertexBuffer = CType(sender, VertexBuffer)
             Dim verts() As CustomVertex.PositionColored = CType(vb.Lock(0, 0), CustomVertex.PositionColored())
-            Dim i, j As Integer
+            Dim i As Integer
 
 
             couleurs1 = RGB(256, 0, 0)
